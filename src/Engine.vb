@@ -489,9 +489,9 @@ theEnd:
     ElseIf Not _deleteTemp Then
       launchProcess = New Process
       With launchProcess.StartInfo
-        .FileName = UpdateCenterFolder & "UPDATECENTER.EXE"
+        .FileName = Path.Combine(UpdateCenterFolder.TrimEnd("\"c), "UPDATECENTER.EXE")
         .Arguments = "DELETETEMP"
-        .WorkingDirectory = UpdateCenterFolder
+        .WorkingDirectory = UpdateCenterFolder.TrimEnd("\"c)
       End With
       launchProcess.Start()
     End If
@@ -706,9 +706,9 @@ theEnd:
 
     tmpProc = New Process
     With tmpProc.StartInfo
-      .FileName = """" & UpdateCenterFolder & IIf(temporary, "UPDATECENTER.TEMP.EXE", "UPDATECENTER.EXE") & """"
+      .FileName = Path.Combine(UpdateCenterFolder.TrimEnd("\"c), IIf(temporary, "UPDATECENTER.TEMP.EXE", "UPDATECENTER.EXE"))
       .Arguments = args
-      .WorkingDirectory = UpdateCenterFolder
+      .WorkingDirectory = UpdateCenterFolder.TrimEnd("\"c)
     End With
 
     Log.AddEntry(Log.TypeEnum.Debug, "Executing UpdateCenter" & IIf(temporary, " Temporary", "") & " (" & tmpProc.StartInfo.FileName & ") with the following arguments: " & HideSecrets(tmpProc.StartInfo.Arguments))

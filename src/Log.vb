@@ -6,6 +6,7 @@ Public Class Log
     Enum TypeEnum
         Debug = 0
         General = 1
+        Normal = General
     End Enum
 
 

@@ -248,7 +248,7 @@ Public Class Main
             Me._proxy = System.Net.WebRequest.GetSystemWebProxy
         ElseIf Engine.ProxyServer.Length > 0 Then
             Try
-                _proxy = New System.Net.WebProxy(Engine.ProxyServer, Engine.ProxyPort)
+                _proxy = New System.Net.WebProxy(Engine.ProxyServer, CInt(Engine.ProxyPort))
                 With DirectCast(_proxy, System.Net.WebProxy)
                     'bypass
                     .BypassProxyOnLocal = False
@@ -1264,7 +1264,7 @@ errorExit:
                     With p.StartInfo
                         .FileName = Engine.DestinationFolder & filename
                         .Arguments = Me._run(filename)
-                        .WorkingDirectory = Engine.DestinationFolder
+                        .WorkingDirectory = Engine.DestinationFolder.TrimEnd("\"c)
                     End With
                     p.Start()
                     p.Dispose()

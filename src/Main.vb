@@ -1286,7 +1286,7 @@ errorExit:
         End If
     End Sub
 
-    Private Sub lblStatus_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles lblStatus.Click
+    Private Sub lblStatus_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles lblStatus.Click, lblSimpleStatus.Click
         If Me._showLog Then Process.Start("notepad.exe", """" & Log.GetFilename(Log.TypeEnum.General) & """")
     End Sub
 

@@ -318,23 +318,23 @@ Partial Class Manual
         Me.chkSelfUpdate.FlatStyle = System.Windows.Forms.FlatStyle.System
         Me.chkSelfUpdate.Location = New System.Drawing.Point(16, 488)
         Me.chkSelfUpdate.Name = "chkSelfUpdate"
-        Me.chkSelfUpdate.Size = New System.Drawing.Size(128, 24)
+        Me.chkSelfUpdate.Size = New System.Drawing.Size(152, 24)
         Me.chkSelfUpdate.TabIndex = 5
         '
         'chkReview
         '
         Me.chkReview.FlatStyle = System.Windows.Forms.FlatStyle.System
-        Me.chkReview.Location = New System.Drawing.Point(144, 488)
+        Me.chkReview.Location = New System.Drawing.Point(168, 488)
         Me.chkReview.Name = "chkReview"
-        Me.chkReview.Size = New System.Drawing.Size(128, 24)
+        Me.chkReview.Size = New System.Drawing.Size(120, 24)
         Me.chkReview.TabIndex = 6
         '
         'chkForce
         '
         Me.chkForce.FlatStyle = System.Windows.Forms.FlatStyle.System
-        Me.chkForce.Location = New System.Drawing.Point(272, 488)
+        Me.chkForce.Location = New System.Drawing.Point(288, 488)
         Me.chkForce.Name = "chkForce"
-        Me.chkForce.Size = New System.Drawing.Size(128, 24)
+        Me.chkForce.Size = New System.Drawing.Size(112, 24)
         Me.chkForce.TabIndex = 7
         '
         'btnUpdate

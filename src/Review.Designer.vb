@@ -81,7 +81,7 @@ Partial Class Review
         'lstFilesNewDate
         '
         Me.lstFilesNewDate.TextAlign = System.Windows.Forms.HorizontalAlignment.Center
-        Me.lstFilesNewDate.Width = 110
+        Me.lstFilesNewDate.Width = 130
         '
         'lstFilesSize
         '
@@ -100,7 +100,7 @@ Partial Class Review
         'lstFilesCurrentDate
         '
         Me.lstFilesCurrentDate.TextAlign = System.Windows.Forms.HorizontalAlignment.Center
-        Me.lstFilesCurrentDate.Width = 110
+        Me.lstFilesCurrentDate.Width = 130
         '
         'btnUpdate
         '

@@ -1,0 +1,86 @@
+''' <summary>FTP repositories, self-update, product validation and the log viewer.</summary>
+Public Class RemoteTests
+    <Fact>
+    Public Sub FtpUpdateInstallsInPassiveAndActiveMode()
+        Using s As New Sandbox
+            s.Ini()
+            s.AddFile("a.txt", "A")
+            s.AddFile("b.txt", "B", folder:="sub")
+            Dim port As Integer = s.ServeFtp(s.Repo)
+
+            For Each passive As String In {"1", "0"}
+                Directory.Delete(s.Dest, True)
+                Directory.CreateDirectory(s.Dest)
+                s.Run(Sandbox.Product, "SILENT", "-D" & s.Dest, "-BUftp://127.0.0.1/", "-FPORT" & port, "-FPASSIVE" & passive, "NOSELFUPDATE")
+                s.AssertInstalled("a.txt", "A")
+                s.AssertInstalled("sub/b.txt", "B")
+            Next
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FtpUpdateWithNoServerInstallsNothing()
+        Using s As New Sandbox
+            s.Ini()
+            s.AddFile("a.txt", "A")
+
+            s.Run(Sandbox.Product, "SILENT", "-D" & s.Dest, "-BUftp://127.0.0.1/", "-FPORT" & Sandbox.FreePort(), "NOSELFUPDATE")
+            Assert.Empty(Directory.GetFileSystemEntries(s.Dest))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SelfUpdateReplacesTheProgramAndTheNewStartUpdatesTheProduct()
+        Using s As New Sandbox
+            s.Ini()
+            s.AddFile("a.txt", "A")
+            Dim program As String = Path.Combine(s.App, "UPDATECENTER.EXE")
+            Dim version As String = FileVersionInfo.GetVersionInfo(program).FileVersion
+            Dim site As String = Path.Combine(s.Root, "site")
+            Dim updateCenter As String = Path.Combine(site, "http:", "updates.example", "UpdateCenter")
+            Directory.CreateDirectory(updateCenter)
+            Using zip As New ICSharpCode.SharpZipLib.Zip.ZipOutputStream(File.Create(Path.Combine(updateCenter, "UPDATECENTER.EXE.zip")))
+                Dim bytes() As Byte = File.ReadAllBytes(program)
+                zip.PutNextEntry(New ICSharpCode.SharpZipLib.Zip.ZipEntry("UPDATECENTER.EXE"))
+                zip.Write(bytes, 0, bytes.Length)
+            End Using
+            File.WriteAllText(Path.Combine(updateCenter, "filesv3.txt"), "UPDATECENTER.EXE=2024-01-02 03:04:05|1|1|" & version & "||" & vbCrLf)
+            File.SetLastWriteTime(program, #1/1/2020#)
+            s.Proxy = "http://127.0.0.1:" & s.ServeHttp(site)
+
+            s.Run(Sandbox.Product, "SILENT", "-D" & s.Dest, "-BU" & s.Repo)
+            Assert.Equal(Sandbox.RemoteDate, File.GetLastWriteTime(program))
+            s.AssertInstalled("a.txt", "A")
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SilentUpdateOfAProductTheBoxServerRefusesInstallsNothing()
+        Using s As New Sandbox
+            s.Ini("VALIDATE=1", "BOXSERVER=127.0.0.1:" & s.ServeHttp(Sandbox.Stubs), "BOXPRODUCT=7")
+            s.AddFile("a.txt", "A")
+
+            s.Run(Sandbox.Product, "SILENT", "-D" & s.Dest, "-BU" & s.Repo, "NOSELFUPDATE")
+            Assert.Empty(Directory.GetFileSystemEntries(s.Dest))
+            Assert.Contains("(" & New Language_English().Status_ValidationNoLicense & ")", s.DebugLogSince())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ClickOnTheErrorStatusShowsTheLog()
+        Using s As New Sandbox
+            s.Ini()
+            s.AddFile("a.txt", "A")
+            File.AppendAllText(Path.Combine(s.Repo, Sandbox.Product, "filesv3.txt"), "b.txt=2024-01-02 03:04:05|1|no size|1.0.0.0||G1" & vbCrLf)
+            Dim marker As String = "log viewer " & Guid.NewGuid().ToString("N")
+            Log.AddEntry(Log.TypeEnum.General, marker)
+
+            s.Start(Sandbox.Product, "-D" & s.Dest, "-BU" & s.Repo, "NOSELFUPDATE")
+            Dim id As String = Sandbox.Window("Update Center - Product")
+            Threading.Thread.Sleep(1000)
+            Sandbox.Xdo("mousemove", "--window", id, "288", "108", "click", "1")
+            s.WaitChain()
+            Assert.Contains(marker, s.Output.ToString())
+        End Using
+    End Sub
+End Class

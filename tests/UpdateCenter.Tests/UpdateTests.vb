@@ -1,0 +1,132 @@
+''' <summary>Updates from a folder or HTTP repository, and the rules that choose the files to take.</summary>
+Public Class UpdateTests
+    Private Shared Function Folder(ByVal s As Sandbox, ByVal ParamArray words() As String) As String()
+        Return {Sandbox.Product}.Concat(words).Concat({"-D" & s.Dest, "-BU" & s.Repo, "NOSELFUPDATE"}).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub CheckOnlyWritesTheFilesToTakeAndEndsWithTheirCount()
+        Using s As New Sandbox
+            s.Ini("GROUP=G1;Group one")
+            s.AddFile("a.txt", "A")
+            s.AddFile("b.txt", "B", folder:="sub")
+
+            Assert.Equal(255, s.Run(Folder(s, "CHECKONLY", "result.txt")))
+            Dim lines() As String = s.Result()
+            Assert.Equal({"2", "GROUP=G1;Group one"}, lines.Take(2))
+            Assert.StartsWith("a.txt=", lines(2))
+            Assert.StartsWith("b.txt=", lines(3))
+            Assert.Empty(Directory.GetFileSystemEntries(s.Dest))
+
+            s.Local("a.txt", "A")
+            s.Local("sub/b.txt", "B")
+            Assert.Equal(0, s.Run(Folder(s, "CHECKONLY", "result.txt")))
+            Assert.Equal({"0"}, s.Result())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SilentUpdateFromAFolderInstallsEachFileWithItsRemoteDate()
+        Using s As New Sandbox
+            s.Ini()
+            s.AddFile("a.txt", "A")
+            s.AddFile("b.txt", "B", folder:="sub.inner")
+
+            Assert.Equal(0, s.Run(Folder(s, "SILENT")))
+            s.AssertInstalled("a.txt", "A")
+            s.AssertInstalled("sub/inner/b.txt", "B")
+            Assert.Empty(Directory.GetFiles(s.Dest, "*.zip"))
+            Assert.False(File.Exists(Path.Combine(s.App, "UPDATECENTER.TEMP.EXE")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SilentUpdateFromAnHttpRepository()
+        Using s As New Sandbox
+            s.Ini()
+            s.AddFile("a.txt", "A")
+            s.AddFile("b.txt", "B", folder:="sub")
+            Dim port As Integer = s.ServeHttp(s.Repo)
+
+            s.Run(Sandbox.Product, "SILENT", "-D" & s.Dest, "-BUhttp://127.0.0.1:" & port & "/", "NOSELFUPDATE")
+            s.AssertInstalled("a.txt", "A")
+            s.AssertInstalled("sub/b.txt", "B")
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MainWindowCountsDownThenStartsTheExecuteFileInTheDestination()
+        Using s As New Sandbox
+            s.Ini()
+            s.AddFile("a.txt", "A")
+            File.WriteAllText(Path.Combine(s.Dest, "run.sh"), "#!/bin/sh" & vbLf & "echo ""$PWD $1"" > ran.txt" & vbLf)
+            Process.Start("chmod", "+x " & Path.Combine(s.Dest, "run.sh")).WaitForExit()
+
+            Dim started As DateTime = Now
+            s.Run(Folder(s, "-EFrun.sh", "-EAnow"))
+            s.AssertInstalled("a.txt", "A")
+            Dim ran As String = Path.Combine(s.Dest, "ran.txt")
+            Assert.Equal(s.Dest & " now", File.ReadAllText(ran).Trim())
+            Assert.True((File.GetLastWriteTime(ran) - started).TotalSeconds >= 9, "started before the countdown")
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub VitalFilesAreBackUnderTheirNames()
+        Using s As New Sandbox
+            s.Ini("VITALFILENAMES=new.txt|same.txt")
+            s.AddFile("new.txt", "new")
+            s.AddFile("same.txt", "same")
+            s.Local("new.txt", "old", #1/1/2020#)
+            s.Local("same.txt", "same")
+
+            s.Run(Folder(s, "SILENT"))
+            s.AssertInstalled("new.txt", "new")
+            s.AssertInstalled("same.txt", "same")
+            Assert.Empty(Directory.GetFiles(s.Dest, "*.tmp"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub VersionsDatesDoNotUpdateAndForceChooseTheFilesToTake()
+        Using s As New Sandbox
+            Dim library As String = Path.Combine(s.App, "ICSharpCode.SharpZipLib.dll")
+            Dim version As String = FileVersionInfo.GetVersionInfo(library).FileVersion
+            s.Ini("DONOTUPDATE=keep.txt")
+            s.AddFile("older.dll", "older", "1.0.0.0")
+            s.AddFile("equal.dll", "equal", version)
+            s.AddFile("keep.txt", "keep")
+            s.AddFile("new.txt", "new")
+            File.Copy(library, Path.Combine(s.Dest, "older.dll"))
+            File.Copy(library, Path.Combine(s.Dest, "equal.dll"))
+            File.SetLastWriteTime(Path.Combine(s.Dest, "older.dll"), #1/1/2020#)
+            File.SetLastWriteTime(Path.Combine(s.Dest, "equal.dll"), #1/1/2020#)
+            s.Local("keep.txt", "old", #1/1/2020#)
+
+            s.Run(Folder(s, "CHECKONLY", "result.txt"))
+            Dim lines() As String = s.Result()
+            Assert.Equal("2", lines(0))
+            Assert.Equal({"equal.dll", "new.txt"}, lines.Skip(2).Select(Function(l) l.Split("="c)(0)))
+
+            s.Run(Folder(s, "FORCE", "CHECKONLY", "result.txt"))
+            Assert.Equal("4", s.Result()(0))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ExcludedGroupsAndBackupChooseWhatIsRead()
+        Using s As New Sandbox
+            s.Ini()
+            s.AddFile("one.txt", "one", groups:="G1")
+            s.AddFile("two.txt", "two", groups:="G2")
+            s.AddFile("both.txt", "both", groups:="G1;G2")
+            s.AddFile("old.txt", "old", productPath:=Sandbox.Product & "/_backup")
+
+            s.Run(Folder(s, "G2", "SILENT"))
+            Assert.Equal({"both.txt", "one.txt"}, Directory.GetFiles(s.Dest).Select(AddressOf Path.GetFileName).OrderBy(Function(n) n))
+
+            s.Run(Folder(s, "BACKUP", "SILENT"))
+            s.AssertInstalled("old.txt", "old")
+        End Using
+    End Sub
+End Class

@@ -39,11 +39,7 @@ Public Class RemoteTests
             Dim site As String = Path.Combine(s.Root, "site")
             Dim updateCenter As String = Path.Combine(site, "http:", "updates.example", "UpdateCenter")
             Directory.CreateDirectory(updateCenter)
-            Using zip As New ICSharpCode.SharpZipLib.Zip.ZipOutputStream(File.Create(Path.Combine(updateCenter, "UPDATECENTER.EXE.zip")))
-                Dim bytes() As Byte = File.ReadAllBytes(program)
-                zip.PutNextEntry(New ICSharpCode.SharpZipLib.Zip.ZipEntry("UPDATECENTER.EXE"))
-                zip.Write(bytes, 0, bytes.Length)
-            End Using
+            Sandbox.WriteZip(Path.Combine(updateCenter, "UPDATECENTER.EXE.zip"), "UPDATECENTER.EXE", File.ReadAllBytes(program))
             File.WriteAllText(Path.Combine(updateCenter, "filesv3.txt"), "UPDATECENTER.EXE=2024-01-02 03:04:05|1|1|" & version & "||" & vbCrLf)
             File.SetLastWriteTime(program, #1/1/2020#)
             s.Proxy = "http://127.0.0.1:" & s.ServeHttp(site)

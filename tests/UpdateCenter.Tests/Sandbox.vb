@@ -65,12 +65,16 @@ Public Class Sandbox
         Dim productFolder As String = Path.Combine(Repo, productPath)
         Directory.CreateDirectory(productFolder)
         Dim zipPath As String = Path.Combine(productFolder, If(folder = "", "", folder & ".") & name & ".zip")
+        WriteZip(zipPath, name, Text.Encoding.ASCII.GetBytes(content))
+        File.AppendAllText(Path.Combine(productFolder, "filesv3.txt"), name & "=2024-01-02 03:04:05|" & content.Length & "|" & New FileInfo(zipPath).Length & "|" & version & "|" & folder & "|" & groups & vbCrLf)
+    End Sub
+
+    ''' <summary>Writes a zip holding one entry.</summary>
+    Public Shared Sub WriteZip(ByVal zipPath As String, ByVal entryName As String, ByVal bytes() As Byte)
         Using zip As New ZipOutputStream(File.Create(zipPath))
-            Dim bytes() As Byte = Text.Encoding.ASCII.GetBytes(content)
-            zip.PutNextEntry(New ZipEntry(name))
+            zip.PutNextEntry(New ZipEntry(entryName))
             zip.Write(bytes, 0, bytes.Length)
         End Using
-        File.AppendAllText(Path.Combine(productFolder, "filesv3.txt"), name & "=2024-01-02 03:04:05|" & content.Length & "|" & New FileInfo(zipPath).Length & "|" & version & "|" & folder & "|" & groups & vbCrLf)
     End Sub
 
     ''' <summary>Writes a file in the destination folder with the given date (the remote one if none).</summary>

@@ -713,6 +713,8 @@ theEnd:
 
     Log.AddEntry(Log.TypeEnum.Debug, "Executing UpdateCenter" & IIf(temporary, " Temporary", "") & " (" & tmpProc.StartInfo.FileName & ") with the following arguments: " & HideSecrets(tmpProc.StartInfo.Arguments))
     tmpProc.Start()
+    ' the new run's own chain deletes the temporary copy it makes; a DELETETEMP from here could delete it before it starts
+    If Not temporary Then _deleteTemp = True
 
     Return tmpProc
   End Function

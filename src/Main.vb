@@ -191,7 +191,7 @@ Public Class Main
 
                     For Each exeName As String In Me._executables.Keys
                         Try
-                            If proc.MainModule.FileName.ToUpper = (GetDestinationFolder(exeName) & exeName).ToUpper Then
+                            If proc.MainModule.FileName.ToUpper = IO.Path.GetFullPath(GetDestinationFolder(exeName) & exeName).ToUpper Then
                                 noOpen = False
                                 Exit For
                             End If

@@ -72,6 +72,27 @@ Public Class UpdateTests
     End Sub
 
     <Fact>
+    Public Sub UpdateWaitsUntilTheProductsExecutableEnds()
+        Using s As New Sandbox
+            s.Ini("EXECUTABLES=prog.exe")
+            s.AddFile("a.txt", "A")
+            Dim prog As String = Path.Combine(s.Dest, "prog.exe")
+            File.Copy("/bin/sleep", prog)
+            Process.Start("chmod", "+x " & prog).WaitForExit()
+            Dim running As Process = Process.Start(prog, "4")
+
+            s.Start(Folder(s, "SILENT"))
+            Do Until running.HasExited
+                Assert.Null(s.Installed("a.txt"))
+                Threading.Thread.Sleep(200)
+            Loop
+            Assert.Contains("Checking open executables...", s.DebugLogSince())
+            s.WaitChain()
+            s.AssertInstalled("a.txt", "A")
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub VitalFilesAreBackUnderTheirNames()
         Using s As New Sandbox
             s.Ini("VITALFILENAMES=new.txt|same.txt")

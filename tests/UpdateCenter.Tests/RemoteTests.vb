@@ -36,16 +36,29 @@ Public Class RemoteTests
             s.AddFile("a.txt", "A")
             Dim program As String = Path.Combine(s.App, "UPDATECENTER.EXE")
             Dim version As String = FileVersionInfo.GetVersionInfo(program).FileVersion
-            Dim site As String = Path.Combine(s.Root, "site")
-            Dim updateCenter As String = Path.Combine(site, "http:", "updates.example", "UpdateCenter")
-            Directory.CreateDirectory(updateCenter)
+            Dim updateCenter As String = s.ServeUpdateCenter()
             Sandbox.WriteZip(Path.Combine(updateCenter, "UPDATECENTER.EXE.zip"), "UPDATECENTER.EXE", File.ReadAllBytes(program))
             File.WriteAllText(Path.Combine(updateCenter, "filesv3.txt"), "UPDATECENTER.EXE=2024-01-02 03:04:05|1|1|" & version & "||" & vbCrLf)
             File.SetLastWriteTime(program, #1/1/2020#)
-            s.Proxy = "http://127.0.0.1:" & s.ServeHttp(site)
 
             s.Run(Sandbox.Product, "SILENT", "-D" & s.Dest, "-BU" & s.Repo)
             Assert.Equal(Sandbox.RemoteDate, File.GetLastWriteTime(program))
+            s.AssertInstalled("a.txt", "A")
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AMissingZipLibraryIsDownloadedBeforeTheFilesAreInstalled()
+        Using s As New Sandbox
+            s.Ini()
+            s.AddFile("a.txt", "A")
+            Dim library As String = Path.Combine(s.App, "ICSharpCode.SharpZipLib.dll")
+            Dim updateCenter As String = s.ServeUpdateCenter()
+            File.Move(library, Path.Combine(updateCenter, "ICSharpCode.SharpZipLib.dll"))
+            File.WriteAllText(Path.Combine(updateCenter, "filesv3.txt"), "")
+
+            s.Run(Sandbox.Product, "SILENT", "-D" & s.Dest, "-BU" & s.Repo)
+            Assert.True(File.Exists(library))
             s.AssertInstalled("a.txt", "A")
         End Using
     End Sub

@@ -197,6 +197,15 @@ Public Class Sandbox
         Return Serve("-m http.server {0} --bind 127.0.0.1 --directory """ & folder & """")
     End Function
 
+    ''' <summary>Answers for http://updates.example/UpdateCenter/ through http_proxy from the folder it gives.</summary>
+    Public Function ServeUpdateCenter() As String
+        Dim site As String = Path.Combine(Root, "site")
+        Dim folder As String = Path.Combine(site, "http:", "updates.example", "UpdateCenter")
+        Directory.CreateDirectory(folder)
+        Proxy = "http://127.0.0.1:" & ServeHttp(site)
+        Return folder
+    End Function
+
     ''' <summary>Serves a folder to anonymous FTP users on 127.0.0.1 and gives the port.</summary>
     Public Function ServeFtp(ByVal folder As String) As Integer
         Return Serve("-m pyftpdlib -i 127.0.0.1 -p {0} -d """ & folder & """")

@@ -55,6 +55,50 @@ Public Class UpdateTests
     End Sub
 
     <Fact>
+    Public Sub ProxyFromUpdateCenterIniIsUsedAndABadPortIgnored()
+        Using s As New Sandbox
+            s.Ini()
+            s.AddFile("a.txt", "A")
+            Directory.CreateDirectory(Path.Combine(s.Root, "http:"))
+            Directory.Move(s.Repo, Path.Combine(s.Root, "http:", "repo.example"))
+            Dim ini As String = Path.Combine(s.App, "UpdateCenter.ini")
+            Dim settings As String = "BASEURL=http://repo.example/" & vbCrLf & "PROXYUSEIE=0" & vbCrLf & "PROXYSERVER=127.0.0.1" & vbCrLf & "SELFUPDATE=0" & vbCrLf & "PROXYPORT="
+
+            File.WriteAllText(ini, settings & "eighty" & vbCrLf)
+            s.Run(Sandbox.Product, "SILENT", "-D" & s.Dest)
+            Assert.Contains("PROXY ERROR", s.DebugLogSince())
+            Assert.Empty(Directory.GetFileSystemEntries(s.Dest))
+
+            File.WriteAllText(ini, settings & s.ServeHttp(s.Root) & vbCrLf)
+            s.Run(Sandbox.Product, "SILENT", "-D" & s.Dest)
+            s.AssertInstalled("a.txt", "A")
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ConfirmationAsksBeforeUpdatingAndNoInstallsNothing()
+        Using s As New Sandbox
+            s.Ini()
+            s.AddFile("a.txt", "A")
+            s.AddFile("b.txt", "B")
+            Dim args() As String = Folder(s, "CONFIRMATION")
+
+            s.Start(args)
+            Sandbox.Window("UPDATECENTER")
+            Sandbox.Xdo("key", "Tab", "Return")
+            s.WaitChain()
+            Assert.Empty(Directory.GetFileSystemEntries(s.Dest))
+
+            s.Start(args)
+            Sandbox.Window("UPDATECENTER")
+            Sandbox.Xdo("key", "Return")
+            s.WaitChain()
+            s.AssertInstalled("a.txt", "A")
+            s.AssertInstalled("b.txt", "B")
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub MainWindowCountsDownThenStartsTheExecuteFileInTheDestination()
         Using s As New Sandbox
             s.Ini()

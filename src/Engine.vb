@@ -168,7 +168,7 @@ Public Class Engine
 
   Public Shared ReadOnly Property RepositoryType() As RepositoryTypeEnum
     Get
-      If BaseUrl.ToUpper.StartsWith("HTTP://") Then
+      If BaseUrl.ToUpper.StartsWith("HTTP://") Or BaseUrl.ToUpper.StartsWith("HTTPS://") Then
         Return RepositoryTypeEnum.HTTP
       ElseIf BaseUrl.ToUpper.StartsWith("FTP://") Then
         Return RepositoryTypeEnum.FTP

@@ -10,10 +10,10 @@ Public Class FileVersion
     Private _isAShell As Boolean = False
 
     Private _hasVersion As Boolean = False
-    Private _minorVersion As Short = 0
-    Private _majorVersion As Short = 0
-    Private _buildVersion As Short = 0
-    Private _revisionVersion As Short = 0
+    Private _minorVersion As Integer = 0
+    Private _majorVersion As Integer = 0
+    Private _buildVersion As Integer = 0
+    Private _revisionVersion As Integer = 0
 
     Public ReadOnly Property Filename() As String
         Get
@@ -33,25 +33,25 @@ Public Class FileVersion
         End Get
     End Property
 
-    Public ReadOnly Property MinorVersion() As Short
+    Public ReadOnly Property MinorVersion() As Integer
         Get
             Return _minorVersion
         End Get
     End Property
 
-    Public ReadOnly Property MajorVersion() As Short
+    Public ReadOnly Property MajorVersion() As Integer
         Get
             Return _majorVersion
         End Get
     End Property
 
-    Public ReadOnly Property RevisionVersion() As Short
+    Public ReadOnly Property RevisionVersion() As Integer
         Get
             Return _revisionVersion
         End Get
     End Property
 
-    Public ReadOnly Property BuildVersion() As Short
+    Public ReadOnly Property BuildVersion() As Integer
         Get
             Return _buildVersion
         End Get
@@ -103,7 +103,7 @@ Public Class FileVersion
 
     ''' <summary>
     ''' The version string needs exactly four dot-separated parts; any other count gives HasVersion
-    ''' False. A non-numeric or out-of-range part makes CShort throw out of this method.
+    ''' False. A non-numeric part makes CInt throw out of this method.
     ''' </summary>
     Public Shared Function FromString(ByVal filename As String, ByVal version As String, ByVal ashell As Boolean) As FileVersion
         Dim fv As New FileVersion(ashell)
@@ -112,10 +112,10 @@ Public Class FileVersion
         If tmp.Length = 4 Then
             With fv
                 ._hasVersion = True
-                ._majorVersion = CShort(tmp(0))
-                ._minorVersion = CShort(tmp(1))
-                ._buildVersion = CShort(tmp(2))
-                ._revisionVersion = CShort(tmp(3))
+                ._majorVersion = CInt(tmp(0))
+                ._minorVersion = CInt(tmp(1))
+                ._buildVersion = CInt(tmp(2))
+                ._revisionVersion = CInt(tmp(3))
             End With
         End If
         Return fv
@@ -235,20 +235,21 @@ Public Class FileVersion
 
             tmp = tmp.Replace(" ", "")
             tmp = tmp.Replace(",", ".")
+            tmp = System.Text.RegularExpressions.Regex.Match(tmp, "^[0-9.]*").Value
             v = tmp.Split(".")
 
             _hasVersion = True
 
             If v.Length = 0 Then _hasVersion = False
 
-            If v.Length >= 1 Then _majorVersion = CShort(v(0))
-            If v.Length >= 2 Then _minorVersion = CShort(v(1))
-            If v.Length >= 3 Then _buildVersion = CShort(v(2))
-            If v.Length >= 4 Then _revisionVersion = CShort(v(3))
+            If v.Length >= 1 Then _majorVersion = CInt(v(0))
+            If v.Length >= 2 Then _minorVersion = CInt(v(1))
+            If v.Length >= 3 Then _buildVersion = CInt(v(2))
+            If v.Length >= 4 Then _revisionVersion = CInt(v(3))
 
         Catch ex As Exception
-            ' A null FileVersion, a non-numeric part or a part outside Short lands here. Parts
-            ' parsed before the failure keep their values.
+            ' A null FileVersion, or a part left empty once the text after the leading digits and
+            ' dots (such as " (build 5)") is cut, lands here. Parts parsed before it keep their values.
             _hasVersion = False
         End Try
     End Sub

@@ -416,7 +416,11 @@ Public Class Main
 
             'check for updates
             Log.AddEntry(Log.TypeEnum.Debug, "Checking product updates...")
-            CheckProduct()
+            If Not CheckProduct() AndAlso (Not Engine.CheckOnly And Not Engine.Silent) Then
+                endMessage = Language.Current.Status_ErrorConnecting
+                ok = False
+                GoTo errorExit
+            End If
         End If
         If Me._cancelDownload Then GoTo errorExit
 
@@ -739,30 +743,31 @@ errorExit:
                 Dim response As System.Net.HttpWebResponse = request.GetResponse
                 Dim stream As System.IO.Stream = response.GetResponseStream
                 Dim fs As New System.IO.FileStream(GetDestinationFolder(zipLibrary) & zipLibrary, IO.FileMode.Create)
+                Try
+                    Dim len As Integer
+                    Dim size As Integer = 4096
+                    Dim buffer(size - 1) As Byte
+                    Dim currProcess As Integer = 0
+                    Do
+                        len = stream.Read(buffer, 0, size)
+                        If len = 0 Then Exit Do
 
-                Dim len As Integer
-                Dim size As Integer = 4096
-                Dim buffer(size - 1) As Byte
-                Dim currProcess As Integer = 0
-                Do
-                    len = stream.Read(buffer, 0, size)
-                    If len = 0 Then Exit Do
+                        currProcess += len
+                        fs.Write(buffer, 0, len)
+                        fs.Flush()
+                        Try
+                            Me.barStatus.Value = currProcess
+                        Catch ex As Exception
+                        End Try
 
-                    currProcess += len
-                    fs.Write(buffer, 0, len)
-                    fs.Flush()
-                    Try
-                        Me.barStatus.Value = currProcess
-                    Catch ex As Exception
-                    End Try
-
-                    Application.DoEvents()
-                Loop
-
-                fs.Close()
+                        Application.DoEvents()
+                    Loop
+                Finally
+                    fs.Close()
+                    response.Close()
+                End Try
                 fs = Nothing
                 stream = Nothing
-                response.Close()
                 request = Nothing
             End If
         Catch ex As Exception
@@ -954,30 +959,31 @@ errorExit:
             Dim response As System.Net.HttpWebResponse = request.GetResponse
             Dim stream As System.IO.Stream = response.GetResponseStream
             Dim fs As New System.IO.FileStream(localPath, IO.FileMode.Create)
+            Try
+                Dim len As Integer
+                Dim size As Integer = 4096
+                Dim buffer(size - 1) As Byte
+                Dim currProcess As Integer = 0
+                Do
+                    len = stream.Read(buffer, 0, size)
+                    If len = 0 Then Exit Do
 
-            Dim len As Integer
-            Dim size As Integer = 4096
-            Dim buffer(size - 1) As Byte
-            Dim currProcess As Integer = 0
-            Do
-                len = stream.Read(buffer, 0, size)
-                If len = 0 Then Exit Do
+                    currProcess += len
+                    fs.Write(buffer, 0, len)
+                    fs.Flush()
+                    Try
+                        Me.barStatus.Value = currProcess
+                    Catch ex As Exception
+                    End Try
 
-                currProcess += len
-                fs.Write(buffer, 0, len)
-                fs.Flush()
-                Try
-                    Me.barStatus.Value = currProcess
-                Catch ex As Exception
-                End Try
-
-                Application.DoEvents()
-            Loop
-
-            fs.Close()
+                    Application.DoEvents()
+                Loop
+            Finally
+                fs.Close()
+                response.Close()
+            End Try
             fs = Nothing
             stream = Nothing
-            response.Close()
             request = Nothing
         ElseIf Engine.RepositoryType = Engine.RepositoryTypeEnum.FTP Then
             DownloadFileFTP(localPath, Engine.FTPPath & folder & "/" & filename)

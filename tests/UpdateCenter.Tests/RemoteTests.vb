@@ -19,9 +19,12 @@ Public Class RemoteTests
     End Sub
 
     <Fact>
-    Public Sub FtpUpdateWithNoServerInstallsNothing()
+    Public Sub FtpUpdateWithNoFileListOrNoServerInstallsNothing()
         Using s As New Sandbox
             s.Ini()
+            s.Run(Sandbox.Product, "-D" & s.Dest, "-BUftp://127.0.0.1/", "-FPORT" & s.ServeFtp(s.Repo), "NOSELFUPDATE")
+            Assert.Contains("ERR Error while updating!", s.DebugLogSince())
+
             s.AddFile("a.txt", "A")
 
             s.Run(Sandbox.Product, "SILENT", "-D" & s.Dest, "-BUftp://127.0.0.1/", "-FPORT" & Sandbox.FreePort(), "NOSELFUPDATE")

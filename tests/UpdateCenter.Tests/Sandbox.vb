@@ -197,6 +197,23 @@ Public Class Sandbox
         Return Serve("-m http.server {0} --bind 127.0.0.1 --directory """ & folder & """")
     End Function
 
+    ''' <summary>Serves a folder like ServeHttp, but resets the connection after the first bytes of each zip.</summary>
+    Public Function ServeHttpCuttingZips(ByVal folder As String) As Integer
+        Dim script As String = Path.Combine(Root, "cut.py")
+        File.WriteAllLines(script, {
+            "import http.server, os, socket, struct, sys",
+            "class Handler(http.server.SimpleHTTPRequestHandler):",
+            "    def do_GET(self):",
+            "        if not self.path.endswith('.zip'): return super().do_GET()",
+            "        self.send_response(200); self.send_header('Content-Length', '100000'); self.end_headers()",
+            "        self.wfile.write(b'PK' * 100); self.wfile.flush(); self.close_connection = True",
+            "        self.connection.setsockopt(socket.SOL_SOCKET, socket.SO_LINGER, struct.pack('ii', 1, 0))",
+            "        self.connection.close()",
+            "os.chdir(sys.argv[2])",
+            "http.server.HTTPServer(('127.0.0.1', int(sys.argv[1])), Handler).serve_forever()"})
+        Return Serve("""" & script & """ {0} """ & folder & """")
+    End Function
+
     ''' <summary>Answers for http://updates.example/UpdateCenter/ through http_proxy from the folder it gives.</summary>
     Public Function ServeUpdateCenter() As String
         Dim site As String = Path.Combine(Root, "site")

@@ -1,7 +1,7 @@
 Imports System.Globalization
 Imports System.Threading
 
-''' <summary>FileVersion, the INI password format, the log's shrink and the language choice.</summary>
+''' <summary>FileVersion, the repository type, the INI password format, the log's shrink and the language choice.</summary>
 Public Class UnitTests
     <Fact>
     Public Sub AShellHeaderGivesTheVersionAndAnyOtherMarkerNone()
@@ -29,6 +29,12 @@ Public Class UnitTests
         Dim threeParts As FileVersion = FileVersion.FromString("a.dll", "1.2.3", False)
         Assert.False(threeParts.HasVersion)
         Assert.Equal(FileVersion.CompareToResult.Unknown, v.CompareTo(threeParts))
+    End Sub
+
+    <Fact>
+    Public Sub AnHttpsBaseUrlIsAnHttpRepository()
+        Engine.BaseUrl = "https://repo.example/"
+        Assert.Equal(Engine.RepositoryTypeEnum.HTTP, Engine.RepositoryType)
     End Sub
 
     <Fact>

@@ -41,16 +41,31 @@ Public Class UpdateTests
     End Sub
 
     <Fact>
-    Public Sub SilentUpdateFromAnHttpRepository()
+    Public Sub SilentUpdateFromAnHttpRepositoryAndAMissingFileListOrACutDownloadIsAnError()
         Using s As New Sandbox
             s.Ini()
+            Dim port As Integer = s.ServeHttp(s.Repo)
+            s.Run(Sandbox.Product, "-D" & s.Dest, "-BUhttp://127.0.0.1:" & port & "/", "NOSELFUPDATE")
+            Assert.Contains("ERR Error while updating!", s.DebugLogSince())
+
             s.AddFile("a.txt", "A")
             s.AddFile("b.txt", "B", folder:="sub")
-            Dim port As Integer = s.ServeHttp(s.Repo)
-
             s.Run(Sandbox.Product, "SILENT", "-D" & s.Dest, "-BUhttp://127.0.0.1:" & port & "/", "NOSELFUPDATE")
             s.AssertInstalled("a.txt", "A")
             s.AssertInstalled("sub/b.txt", "B")
+
+            ' While the window shows the error of a cut download, no process holds a file of the destination open.
+            Directory.Delete(s.Dest, True)
+            Directory.CreateDirectory(s.Dest)
+            s.Start(Sandbox.Product, "-D" & s.Dest, "-BUhttp://127.0.0.1:" & s.ServeHttpCuttingZips(s.Repo) & "/", "NOSELFUPDATE")
+            Dim deadline As DateTime = Now.AddSeconds(30)
+            Do Until s.DebugLogSince().Split({"ERR Error while updating!"}, StringSplitOptions.None).Length = 3 OrElse Now > deadline
+                Threading.Thread.Sleep(200)
+            Loop
+            Dim find As Process = Process.Start(New ProcessStartInfo("find", "/proc -maxdepth 3 -lname """ & s.Dest & "/*""") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+            Assert.Equal("", find.StandardOutput.ReadToEnd())
+            s.WaitChain()
+            Assert.Null(s.Installed("a.txt"))
         End Using
     End Sub
 
@@ -155,14 +170,15 @@ Public Class UpdateTests
     <Fact>
     Public Sub VersionsDatesDoNotUpdateAndForceChooseTheFilesToTake()
         Using s As New Sandbox
-            Dim library As String = Path.Combine(s.App, "ICSharpCode.SharpZipLib.dll")
+            Dim library As String = Path.Combine(s.App, "System.Resources.Extensions.dll")
             Dim version As String = FileVersionInfo.GetVersionInfo(library).FileVersion
+            Assert.Equal("8.0.23.53103", version)
             s.Ini("DONOTUPDATE=keep.txt")
             s.AddFile("older.dll", "older", "1.0.0.0")
             s.AddFile("equal.dll", "equal", version)
             s.AddFile("keep.txt", "keep")
             s.AddFile("new.txt", "new")
-            File.Copy(library, Path.Combine(s.Dest, "older.dll"))
+            File.Copy(GetType(UpdateTests).Assembly.Location, Path.Combine(s.Dest, "older.dll"))
             File.Copy(library, Path.Combine(s.Dest, "equal.dll"))
             File.SetLastWriteTime(Path.Combine(s.Dest, "older.dll"), #1/1/2020#)
             File.SetLastWriteTime(Path.Combine(s.Dest, "equal.dll"), #1/1/2020#)

@@ -513,7 +513,7 @@ theEnd:
 
 #Region "Methods"
   Private Shared Sub LoadIni()
-    Dim tmpSR As StreamReader
+    Dim tmpSR As StreamReader = Nothing
     Dim tmpEx As Exception
     Dim tmpTxt As String
     Dim tmpParts() As String
@@ -562,6 +562,7 @@ theEnd:
         tmpSR.Close()
         tmpSR = Nothing
       Catch tmpEx
+        If tmpSR IsNot Nothing Then tmpSR.Close()
         Log.AddEntry(Log.TypeEnum.Debug, "ERROR while reading ini file (" & tmpEx.Message & ")")
       End Try
     End If

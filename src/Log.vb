@@ -24,10 +24,10 @@ Public Class Log
             ' Integer division means the file must reach 41 KB before shrinking; 41,000 bytes \
             ' 1024 = 40, which does not exceed 40.
             If iFileSize \ 1024 > MaxLogSize Then
+                Dim fs As System.IO.FileStream = Nothing
+                Dim fs2 As System.IO.FileStream = Nothing
                 Try
                     Dim buf() As Byte
-                    Dim fs As System.IO.FileStream
-                    Dim fs2 As System.IO.FileStream
 
                     Dim tempfile As String = System.IO.Path.GetTempFileName
 
@@ -66,7 +66,9 @@ Public Class Log
                     System.IO.File.Delete(filename)
                     System.IO.File.Move(tempfile, filename)
                 Catch ex As Exception
-
+                    ' A log held open elsewhere: the shrink waits for a later entry.
+                    If fs IsNot Nothing Then fs.Close()
+                    If fs2 IsNot Nothing Then fs2.Close()
                 End Try
             End If
         End If

@@ -1012,6 +1012,7 @@ errorExit:
 
             out_fs.Close()
             out_fs = Nothing
+            in_fs.Close()
             in_fs = Nothing
         End If
     End Sub
@@ -1309,7 +1310,11 @@ errorExit:
         With sf
             .Alignment = StringAlignment.Center
         End With
-        formGraphics.DrawString(Language.Current.Main_PaintTitle, New Font("Tahoma", 12, FontStyle.Bold), Brushes.White, sizeA / 2, 41, sf)
+        Dim titleFont As New Font("Tahoma", 12, FontStyle.Bold)
+        formGraphics.DrawString(Language.Current.Main_PaintTitle, titleFont, Brushes.White, sizeA / 2, 41, sf)
+        titleFont.Dispose()
+        sf.Dispose()
+        brushA.Dispose()
 
         Dim graph1Poly As New ArrayList
         graph1Poly.Add(New PointF(sizeA / 2, 100))
@@ -1322,6 +1327,7 @@ errorExit:
         Dim screeA() As PointF = graph1Poly.ToArray(GetType(PointF))
         Dim brushAA As LinearGradientBrush = New LinearGradientBrush(New PointF(0, 100), New PointF(0, 200), Color.FromArgb(255, 255, 255, 255), Color.FromArgb(0, 255, 255, 255))
         formGraphics.FillPolygon(brushAA, screeA)
+        brushAA.Dispose()
 
         formGraphics.DrawLine(Pens.LightGray, sizeA, 0, sizeA, Me.ClientSize.Height)
     End Sub

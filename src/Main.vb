@@ -425,29 +425,29 @@ Public Class Main
         If Me._cancelDownload Then GoTo errorExit
 
         Log.AddEntry(Log.TypeEnum.Debug, "Starting update process...")
-        Dim fileFolder As String
+        Dim localDate As String
         Dim fileV() As String
         If Engine.Review Then
             With New Review
                 .Text &= " - " & Me._name
 
-                For Each files() As Object In Me._files
-                    fileV = CType(files(8), String())
+                For Each fileData() As Object In Me._files
+                    fileV = CType(fileData(8), String())
 
-                    Dim item As ListViewItem = .lstFiles.Items.Add(files(0))
-                    Dim locVersion As FileVersion = files(6)
-                    Dim remoteVersion As FileVersion = files(9)
-                    fileFolder = CType(files(10), String)
+                    Dim item As ListViewItem = .lstFiles.Items.Add(fileData(0))
+                    Dim remoteVersion As FileVersion = fileData(6)
+                    Dim localVersion As FileVersion = fileData(9)
+                    localDate = CType(fileData(10), String)
                     With item.SubItems
-                        .Add(IO.Path.GetExtension(files(0)).ToUpper)
-                        .Add(locVersion.ToRealString)
+                        .Add(IO.Path.GetExtension(fileData(0)).ToUpper)
+                        .Add(remoteVersion.ToRealString)
                         .Add(fileV(0))
                         .Add(FormatNumber(CLng(fileV(1)) \ 1024, 0, TriState.True, TriState.True, TriState.True) & "kb")
-                        .Add(files(2))
-                        .Add(remoteVersion.ToRealString)
-                        .Add(fileFolder)
+                        .Add(fileData(2))
+                        .Add(localVersion.ToRealString)
+                        .Add(localDate)
                     End With
-                    item.Tag = files
+                    item.Tag = fileData
                     item.Checked = True
                 Next
 
@@ -463,18 +463,18 @@ Public Class Main
             End With
         End If
 
-        For Each files() As Object In Me._files
-            fileV = CType(files(8), String())
+        For Each fileData() As Object In Me._files
+            fileV = CType(fileData(8), String())
             
-            Dim item As ListViewItem = Me.lstFiles.Items.Add(files(0))
-            Dim locVersion As FileVersion = files(6)
+            Dim item As ListViewItem = Me.lstFiles.Items.Add(fileData(0))
+            Dim remoteVersion As FileVersion = fileData(6)
             With item.SubItems
                 .Add(fileV(0))
-                .Add(locVersion.ToRealString)
+                .Add(remoteVersion.ToRealString)
                 .Add(FormatNumber(CLng(fileV(1)) \ 1024, 0, TriState.True, TriState.True, TriState.True) & "kb")
-                .Add(files(2))
+                .Add(fileData(2))
             End With
-            item.Tag = files
+            item.Tag = fileData
         Next
 
         Try
@@ -486,8 +486,8 @@ Public Class Main
                     fs.WriteLine(Me._files.Count)
                     Dim groupsA As New ArrayList
                     Dim groupsLines As String()
-                    For Each files() As Object In Me._files
-                        groupsLines = files(5).split(";")
+                    For Each fileData() As Object In Me._files
+                        groupsLines = fileData(5).split(";")
                         For Each groupLine As String In groupsLines
                             If Not groupsA.Contains(groupLine) And groupLine.Length > 0 Then
                                 groupsA.Add(groupLine)
@@ -498,10 +498,10 @@ Public Class Main
                         fs.WriteLine("GROUP=" & group & ";" & Me._groups(group))
                     Next
 
-                    For Each files() As Object In Me._files
-                        Dim localVersion As FileVersion = files(6)
+                    For Each fileData() As Object In Me._files
+                        Dim remoteVersion As FileVersion = fileData(6)
 
-                        fs.WriteLine(files(0) & "=" & files(1) & "|" & files(2) & "|" & files(3) & "|" & localVersion.ToRealString & "|" & files(5))
+                        fs.WriteLine(fileData(0) & "=" & fileData(1) & "|" & fileData(2) & "|" & fileData(3) & "|" & remoteVersion.ToRealString & "|" & fileData(5))
                     Next
                     fs.Flush()
                     fs.Close()

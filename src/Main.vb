@@ -509,7 +509,7 @@ Public Class Main
                 End If
 
                 If Me._files.Count > 0 Then
-                    Engine.ExitCode = -1
+                    Engine.ExitCode = Engine.ExitCodes.UpdatesAvailable
                 End If
                 GoTo errorExit
             End If
@@ -578,7 +578,7 @@ Public Class Main
         Catch ex As Exception
             Log.AddEntry(Log.TypeEnum.Debug, "ERROR while updating! (" & ex.Message & ")")
 
-            Engine.ExitCode = -101
+            Engine.ExitCode = Engine.ExitCodes.ErrorUpdating
 
             If Not Engine.Silent Then
                 endMessage = Language.Current.Status_ErrorUpdating
@@ -1348,7 +1348,7 @@ errorExit:
         Dim originalSizeX As Integer = 592
         Dim diff As Integer = originalSizeX - Me.Width
         Me.Left -= diff / 2
-        Me.Width = 592
+        Me.Width = originalSizeX
 
         lblAdvanced.Visible = False
         lblSimpleStatus.Visible = False

@@ -193,7 +193,6 @@ Public Class FileVersion
                 bin = bin & Convert.ToString(i, 2).PadLeft(8, "0")
             Next
 
-            hex = ""
             ' "X" adds no leading zeros, so a marker below 0x1000 prints fewer than four digits
             ' and never matches.
             hex = BinaryToNumber(bin.Substring(0, 16)).ToString("X")
@@ -203,10 +202,10 @@ Public Class FileVersion
             ' revision. Bytes 2-5 of 03 01 10 2A give minor 3, major 1, build 2, revision 0xA10 =
             ' 2576.
             If hex = "FEFF" Or hex = "FFFF" Then
-                _minorVersion = CShort(BinaryToNumber(bin.Substring(16, 8)))
-                _majorVersion = CShort(BinaryToNumber(bin.Substring(24, 8)))
-                _buildVersion = CShort(BinaryToNumber(bin.Substring(40, 4)))
-                _revisionVersion = CShort(BinaryToNumber(bin.Substring(44, 4) & bin.Substring(32, 8)))
+                _minorVersion = BinaryToNumber(bin.Substring(16, 8))
+                _majorVersion = BinaryToNumber(bin.Substring(24, 8))
+                _buildVersion = BinaryToNumber(bin.Substring(40, 4))
+                _revisionVersion = BinaryToNumber(bin.Substring(44, 4) & bin.Substring(32, 8))
                 _hasVersion = True
                 _isAShell = True
             Else

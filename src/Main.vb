@@ -786,18 +786,16 @@ errorExit:
         For Each line As String In text.Split(vbCr)
             line = line.Trim
             If line.Length > 0 Then
-                Dim innerText As String
                 Dim keyValue() As String = line.Split("=")
                 If keyValue.Length = 2 Then
                     Dim fileV() As String = keyValue(1).Split("|")
                     If fileV.Length = 6 Then
-                        innerText = CType(fileV(0), String)
-                        Dim checkDate As DateTime = System.Convert.ToDateTime(innerText)
+                        Dim checkDate As DateTime = System.Convert.ToDateTime(fileV(0))
                         Dim remoteVersion As FileVersion = FileVersion.FromString(keyValue(0), fileV(3), Me._isAShell)
-                        Dim checkFolder As String = CType(fileV(4), String)
+                        Dim checkFolder As String = fileV(4)
                         If (Not Me._SUBFOLDERNODOTS) Then checkFolder = checkFolder.Replace(".", "\")
                         If checkFolder <> "" Then checkFolder &= "\"
-                        Dim groups() As String = CType(fileV(5), String).Split(";")
+                        Dim groups() As String = fileV(5).Split(";")
                         Dim checkUpdate As Boolean = True
 
                         If checkFolder = "" And _
@@ -1038,7 +1036,6 @@ errorExit:
             Dim filename As String = CType(fileData(0), String)
             Dim fsize As Integer = CType(fileData(1), Integer)
             Dim checkFolder As String = CType(fileData(2), String)
-            Dim checkDate As Date = CType(fileData(3), Date)
             lblStatus.Text = Language.SetArgs(Language.Current.Status_Locking, filename)
             Application.DoEvents()
 
@@ -1088,12 +1085,10 @@ errorExit:
         barStatus.Value = 0
         barStatus.Maximum = locks.Count
 
-        Dim currValue As Object
         Dim currFile As Integer = 0
         For Each value As Object In locks.Values
-            currValue = value
-            If TypeOf currValue Is IO.FileStream Then
-                UnlockFile(CType(currValue, IO.FileStream))
+            If TypeOf value Is IO.FileStream Then
+                UnlockFile(CType(value, IO.FileStream))
             End If
             currFile += 1
             Try
@@ -1161,7 +1156,6 @@ errorExit:
                 If doInstall Then
                     'extract the update
                     filename = CType(fileData(0), String)
-                    Dim filesize As Integer = CType(fileData(1), Integer)
                     checkFolder = CType(fileData(2), String)
                     fileDate = CType(fileData(3), Date)
 
@@ -1216,7 +1210,7 @@ errorExit:
     End Function
 
     Private Sub DeleteTempFiles(ByVal files As ArrayList)
-        lblStatus.Text = Language.SetArgs(Language.Current.Status_DeletingTempFiles)
+        lblStatus.Text = Language.Current.Status_DeletingTempFiles
         barStatus.Minimum = 0
         barStatus.Value = 0
         barStatus.Maximum = files.Count

@@ -48,7 +48,7 @@ Public Class Engine
   Public Shared ExecuteFile As String = ""
   Public Shared ExecuteArgs As String = ""
 
-  ' interof stuff
+  ' interop stuff
   Public Shared ExitCode As Integer = 0
 
   ' proxy settings
@@ -249,7 +249,7 @@ Public Class Engine
               File.Delete(UpdateCenterFolder & "UPDATECENTER.TEMP.EXE")
               ExitCode = ExitCodes.TempFileDeleted
               Exit While
-            Catch eX
+            Catch ex
               errorMessage = ex.Message
               Thread.Sleep(2000)
             End Try

@@ -1292,12 +1292,12 @@ errorExit:
     End Sub
 
     Private Sub Main_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
-        Dim sizeA As Integer = 176
+        Dim panelWidth As Integer = 176
         Dim formGraphics As Graphics = e.Graphics
         formGraphics.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
 
-        Dim brushA As LinearGradientBrush = New LinearGradientBrush(New PointF(0, 0), New PointF(0, Me.ClientSize.Height - picLogo.Height), Color.FromArgb(255, 60, 120, 180), Color.FromArgb(0, 60, 120, 180))
-        formGraphics.FillRectangle(brushA, New Rectangle(0, 0, sizeA, Me.ClientSize.Height - picLogo.Height))
+        Dim panelBrush As LinearGradientBrush = New LinearGradientBrush(New PointF(0, 0), New PointF(0, Me.ClientSize.Height - picLogo.Height), Color.FromArgb(255, 60, 120, 180), Color.FromArgb(0, 60, 120, 180))
+        formGraphics.FillRectangle(panelBrush, New Rectangle(0, 0, panelWidth, Me.ClientSize.Height - picLogo.Height))
 
         'Text and Logo
         Dim sf As New StringFormat
@@ -1305,25 +1305,25 @@ errorExit:
             .Alignment = StringAlignment.Center
         End With
         Dim titleFont As New Font("Tahoma", 12, FontStyle.Bold)
-        formGraphics.DrawString(Language.Current.Main_PaintTitle, titleFont, Brushes.White, sizeA / 2, 41, sf)
+        formGraphics.DrawString(Language.Current.Main_PaintTitle, titleFont, Brushes.White, panelWidth / 2, 41, sf)
         titleFont.Dispose()
         sf.Dispose()
-        brushA.Dispose()
+        panelBrush.Dispose()
 
         Dim graph1Poly As New ArrayList
-        graph1Poly.Add(New PointF(sizeA / 2, 100))
-        graph1Poly.Add(New PointF(sizeA - 20, 150))
-        graph1Poly.Add(New PointF(sizeA - 50, 150))
-        graph1Poly.Add(New PointF(sizeA - 50, 200))
+        graph1Poly.Add(New PointF(panelWidth / 2, 100))
+        graph1Poly.Add(New PointF(panelWidth - 20, 150))
+        graph1Poly.Add(New PointF(panelWidth - 50, 150))
+        graph1Poly.Add(New PointF(panelWidth - 50, 200))
         graph1Poly.Add(New PointF(50, 200))
         graph1Poly.Add(New PointF(50, 150))
         graph1Poly.Add(New PointF(20, 150))
-        Dim screeA() As PointF = graph1Poly.ToArray(GetType(PointF))
-        Dim brushAA As LinearGradientBrush = New LinearGradientBrush(New PointF(0, 100), New PointF(0, 200), Color.FromArgb(255, 255, 255, 255), Color.FromArgb(0, 255, 255, 255))
-        formGraphics.FillPolygon(brushAA, screeA)
-        brushAA.Dispose()
+        Dim graph1Points() As PointF = graph1Poly.ToArray(GetType(PointF))
+        Dim graph1Brush As LinearGradientBrush = New LinearGradientBrush(New PointF(0, 100), New PointF(0, 200), Color.FromArgb(255, 255, 255, 255), Color.FromArgb(0, 255, 255, 255))
+        formGraphics.FillPolygon(graph1Brush, graph1Points)
+        graph1Brush.Dispose()
 
-        formGraphics.DrawLine(Pens.LightGray, sizeA, 0, sizeA, Me.ClientSize.Height)
+        formGraphics.DrawLine(Pens.LightGray, panelWidth, 0, panelWidth, Me.ClientSize.Height)
     End Sub
 
     Private Sub barStatus_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles barStatus.Click
